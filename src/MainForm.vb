@@ -8,7 +8,7 @@ Public Class MainForm
     Friend channelList As Dictionary(Of Integer, Dictionary(Of String, String))
     Friend laserOn As Boolean
 
-    Private Sub MainForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Friend Sub MainForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         tuning.GenerateGrid(startingFrequency, endingFrequency, codingBox, channelList, laserOn)
     End Sub
 
