@@ -16,7 +16,6 @@ Public Class SQXBox
     Private ReadOnly memory As New Dictionary(Of Integer, Byte)
     Private moduleType As String = "NONE"
     Private controlValue As Byte = 0
-    Private lowPowerMode As Boolean = True
 
     Public ReadOnly Property Post23Board As Boolean
     Public ReadOnly Property SFPOnlyBoard As Boolean
@@ -112,11 +111,10 @@ Public Class SQXBox
         End While
     End Sub
 
+    ' The simulated module has no low-power mode that any read shows, so these only take the call.
     Public Sub TurnLPMODEOff(ByVal unused As Boolean)
-        lowPowerMode = False
     End Sub
 
     Public Sub TurnLPModeOn(ByVal unused As Boolean)
-        lowPowerMode = True
     End Sub
 End Class
