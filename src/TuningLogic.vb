@@ -309,10 +309,10 @@ Public Class TuningLogic
         ' The laser is switched on while the channel is read and switched off afterwards, which
         ' leaves the laser button showing Laser Off.
         TurnLaserOn(codingBox, laserOn)
-        ' Re-reads once a second, at most 15 times, while the channel is above the list count or,
-        ' for non-QSFP, not positive. A QSFP reading out of range is re-read once and the loop
-        ' then exits.
-        While (currentChannel > channelList.Count() OrElse (currentChannel <= 0 AndAlso Not channelIsNegativeOne)) AndAlso counter < 15
+        ' Re-reads once a second, at most 15 times, while the channel is not one of the grid's
+        ' labels or, for non-QSFP, not positive. A QSFP reading out of range is re-read once and
+        ' the loop then exits.
+        While (Not channelList.ContainsKey(currentChannel) OrElse (currentChannel <= 0 AndAlso Not channelIsNegativeOne)) AndAlso counter < 15
             If Not codingBox.SFPNotInserted Then
                 currentChannel = ReadChannel(81, 144, codingBox)
             ElseIf Not codingBox.QSFPNotInserted Then
@@ -326,9 +326,9 @@ Public Class TuningLogic
             counter = counter + 1
         End While
         TurnLaserOff(codingBox, laserOn)
-        ' For QSFP, the lower-bound test is waived and only the upper bound against the list count
-        ' applies; an SFP channel of 0 shows Not a valid channel.
-        If (currentChannel >= 1 OrElse channelIsNegativeOne) And currentChannel <= channelList.Count Then
+        ' For QSFP, the lower-bound test is waived and the channel need only be one of the grid's
+        ' labels; an SFP channel of 0 shows Not a valid channel.
+        If (currentChannel >= 1 OrElse channelIsNegativeOne) And channelList.ContainsKey(currentChannel) Then
             MainForm.lblCurrentWavelength.Text = channelList(currentChannel).Item("wavelength")
             MainForm.lblITUChannel.Text = channelList(currentChannel).Item("ituChannel")
             MainForm.lblFrequency.Text = channelList(currentChannel).Item("frequency")
@@ -638,11 +638,11 @@ Public Class TuningLogic
 
 
     ''' <summary>
-    ''' This is the exit clause of GenerateGrid's final wait; it is True when both the SFP and XFP
-    ''' not-inserted flags are set.
+    ''' This is the exit clause of GenerateGrid's final wait; it is True when the SFP, XFP and
+    ''' QSFP not-inserted flags are all set.
     ''' </summary>
     Public Function ModuleRemoved(ByRef codingBox As SQXBox) As Boolean
-        Return (codingBox.SFPNotInserted And codingBox.XFPNotInserted)
+        Return (codingBox.SFPNotInserted And codingBox.XFPNotInserted And codingBox.QSFPNotInserted)
     End Function
 
 

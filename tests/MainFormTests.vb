@@ -47,9 +47,12 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub SpacingButtonsRebuildTheQsfpGrid()
-        Dim form As MainForm = Insert("qsfp")
+        ' Channel 61 is within the 96 rows but above the highest label, 60.
+        Dim form As MainForm = Insert("qsfp", "50 12 88 003D")
         form.MainForm_Shown(form, EventArgs.Empty)
         Assert.Equal(96, form.lstvWavelengths.Items.Count)
+        Assert.Equal("Not a valid channel", form.lblCurrentWavelength.Text)
+        Assert.True(form.btnChangeChannel.Enabled)
 
         form.btn100ghz_Click(form.btn100ghz, EventArgs.Empty)
         Assert.Equal(&H50, CInt(form.tuning.GetQSFPGridSpacing(form.codingBox)))
