@@ -40,16 +40,16 @@ Public Class TuningLogic
         If location = 81 Then
             codingBox.wrI2C(81, 127, {2})
         End If
-        Dim ghz As String = codingBox.rdI2C(location, startByte, 2, 1, 1)
-        Dim mhz As String
-        Dim ghzInt As Integer
-        Dim mhzDec As Integer
-        ghzInt = Convert.ToInt32(ghz, 16)
-        mhz = codingBox.rdI2C(location, startByte + 2, 2, 1, 1)
-        mhzDec = Convert.ToInt32(mhz, 16)
+        Dim wholeHex As String = codingBox.rdI2C(location, startByte, 2, 1, 1)
+        Dim fractionHex As String
+        Dim whole As Integer
+        Dim fraction As Integer
+        whole = Convert.ToInt32(wholeHex, 16)
+        fractionHex = codingBox.rdI2C(location, startByte + 2, 2, 1, 1)
+        fraction = Convert.ToInt32(fractionHex, 16)
         ' In VB, Integer / Integer yields a Double, so the fraction is kept; the string form drops
         ' trailing zeros, so 194.30 comes back as 194.3.
-        Return (ghzInt + (mhzDec / 10000)).ToString
+        Return (whole + (fraction / 10000)).ToString
     End Function
 
     ''' <summary>
@@ -66,22 +66,22 @@ Public Class TuningLogic
             Threading.Thread.Sleep(500)
         End If
         Dim currentChannel As Integer
-        Dim firstFourBytes As String
+        Dim channelHex As String
         If Not codingBox.QSFPNotInserted Then
             ' Selects page 18 on address 80 for the read; the New Byte(0) {} write below is a
             ' one-element array holding 0, which sets register 127 back to page 0.
             codingBox.wrI2C(80, 127, {18})
-            firstFourBytes = codingBox.rdI2C(location, channelLocation, 2, 1, 1)
+            channelHex = codingBox.rdI2C(location, channelLocation, 2, 1, 1)
             ' The high byte acts as a sign byte: the channel is low minus high, minus one more
             ' when the high byte is FF. So 0005 gives 5, FFFF gives 255 - 255 - 1 = -1 and FFFE
             ' gives 254 - 255 - 1 = -2, which inverts WriteChannel's encoding.
-            currentChannel = Convert.ToInt32(firstFourBytes.Substring(2, 2), 16) - Convert.ToInt32(firstFourBytes.Substring(0, 2), 16)
-            currentChannel = IIf(firstFourBytes.Substring(0, 2).Equals("FF"), currentChannel - 1, currentChannel)
+            currentChannel = Convert.ToInt32(channelHex.Substring(2, 2), 16) - Convert.ToInt32(channelHex.Substring(0, 2), 16)
+            currentChannel = IIf(channelHex.Substring(0, 2).Equals("FF"), currentChannel - 1, currentChannel)
             codingBox.wrI2C(80, 127, New Byte(0) {})
         Else
-            firstFourBytes = codingBox.rdI2C(location, channelLocation, 2, 1, 1)
+            channelHex = codingBox.rdI2C(location, channelLocation, 2, 1, 1)
             ' Without a QSFP, the two bytes are read as one unsigned number, so 000C gives 12.
-            currentChannel = Convert.ToInt32(firstFourBytes, 16)
+            currentChannel = Convert.ToInt32(channelHex, 16)
         End If
         Return currentChannel
     End Function
@@ -92,18 +92,14 @@ Public Class TuningLogic
     ''' into text with HexToASCII.
     ''' </summary>
     Public Function GetPartNumber(ByRef codingBox As SQXBox, Optional ByVal offset As Integer = 0) As String
-        Dim mhzDec As Integer = 0
-        Dim partNumber As String = codingBox.rdI2C(80, 40 + offset, 16, 1, 1)
-        Return partNumber
+        Return codingBox.rdI2C(80, 40 + offset, 16, 1, 1)
     End Function
 
     ''' <summary>
     ''' Same as GetPartNumber but starting at 68, or 196 with the offset of 128.
     ''' </summary>
     Public Function GetSerialNumber(ByRef codingBox As SQXBox, Optional ByVal offset As Integer = 0) As String
-        Dim mhzDec As Integer = 0
-        Dim partNumber As String = codingBox.rdI2C(80, 68 + offset, 16, 1, 1)
-        Return partNumber
+        Return codingBox.rdI2C(80, 68 + offset, 16, 1, 1)
     End Function
 
     ''' <summary>
@@ -125,9 +121,9 @@ Public Class TuningLogic
             ' So -1 is {255, 255} and -3 is {255, 253}, which ReadChannel turns back into 253 -
             ' 255 - 1 = -3.
             If channelToSet >= 0 Then
-                toWrite = {0, Convert.ToInt32(channelToSet)}
+                toWrite = {0, channelToSet}
             Else
-                toWrite = {255, 256 + Convert.ToInt32(channelToSet)}
+                toWrite = {255, 256 + channelToSet}
             End If
             codingBox.wrI2C(location, channelSetLocation, toWrite)
             Threading.Thread.Sleep(200)
