@@ -159,9 +159,8 @@ Public Class TuningLogic
         Dim minor As Integer = Convert.ToInt32((originalCurrentFrequency - major) * 100)
         Dim firstITU As String = major.ToString()(major.ToString().Length() - 1)
         Dim secondITU As String = minor.ToString().PadLeft(2, "0").Substring(0, 1)
-        Dim isHalfGlobal As Object = IIf(((minor Mod 10) <> 0), "H", "C")
-        Dim globalChannel As String = isHalfGlobal + firstITU + secondITU
-        Return globalChannel
+        Dim channelPrefix As String = IIf(((minor Mod 10) <> 0), "H", "C")
+        Return channelPrefix + firstITU + secondITU
 
     End Function
 
@@ -178,7 +177,7 @@ Public Class TuningLogic
         MainForm.btnChangeChannel.Text = "Initializing..."
         codingBox.waitFor(1000, Nothing)
         gridLoaded = False
-        Dim tmp As String
+        Dim spacingValue As String
         ' Defaults to a step of 0.05, in the same units as the frequencies, with labels counted
         ' from 1; the QSFP branch below can replace both.
         Dim gridSpacing As Double = 0.05
@@ -204,8 +203,8 @@ Public Class TuningLogic
         If Not codingBox.SFPNotInserted Then
             codingBox.wrI2C(81, 127, {2})
             codingBox.waitFor(200, Nothing)
-            tmp = codingBox.rdI2C(81, 140, 2, 1, 1)
-            If tmp.Equals("03E8") Then
+            spacingValue = codingBox.rdI2C(81, 140, 2, 1, 1)
+            If spacingValue.Equals("03E8") Then
                 'change grid spacing to 100ghz'
                 gridSpacing = 0.1
             End If
@@ -274,7 +273,7 @@ Public Class TuningLogic
 
             Dim channelToAdd As New Dictionary(Of String, String)
             channelToAdd.Add("wavelength", currentWavelength.ToString())
-            channelToAdd.Add("ituChannel", currentITUChannel.ToString())
+            channelToAdd.Add("ituChannel", currentITUChannel)
             channelToAdd.Add("frequency", FormatFrequency(currentFrequency.ToString()))
 
             ' Dictionary.Add throws on a repeated key; gridLabel only increases, so each key is
@@ -288,15 +287,15 @@ Public Class TuningLogic
 
 
         ' The channel register depends on the module: address 81 at 144 for SFP, address 80 at 136
-        ' for QSFP, and otherwise address 80 at 112. channelIsNegativeOne is set only for QSFP,
+        ' for QSFP, and otherwise address 80 at 112. channelMayBeNegative is set only for QSFP,
         ' whose channels can be zero or negative.
         Dim currentChannel
-        Dim channelIsNegativeOne = False
+        Dim channelMayBeNegative = False
         If Not codingBox.SFPNotInserted Then
             currentChannel = ReadChannel(81, 144, codingBox)
         ElseIf Not codingBox.QSFPNotInserted Then
             currentChannel = ReadChannel(80, 136, codingBox)
-            channelIsNegativeOne = True
+            channelMayBeNegative = True
         Else
             currentChannel = ReadChannel(80, 112, codingBox)
         End If
@@ -308,7 +307,7 @@ Public Class TuningLogic
         ' Re-reads once a second, at most 15 times, while the channel is not one of the grid's
         ' labels or, for non-QSFP, not positive. A QSFP reading out of range is re-read once and
         ' the loop then exits.
-        While (Not channelList.ContainsKey(currentChannel) OrElse (currentChannel <= 0 AndAlso Not channelIsNegativeOne)) AndAlso counter < 15
+        While (Not channelList.ContainsKey(currentChannel) OrElse (currentChannel <= 0 AndAlso Not channelMayBeNegative)) AndAlso counter < 15
             If Not codingBox.SFPNotInserted Then
                 currentChannel = ReadChannel(81, 144, codingBox)
             ElseIf Not codingBox.QSFPNotInserted Then
@@ -324,7 +323,7 @@ Public Class TuningLogic
         TurnLaserOff(codingBox, laserOn)
         ' For QSFP, the lower-bound test is waived and the channel need only be one of the grid's
         ' labels; an SFP channel of 0 shows Not a valid channel.
-        If (currentChannel >= 1 OrElse channelIsNegativeOne) And channelList.ContainsKey(currentChannel) Then
+        If (currentChannel >= 1 OrElse channelMayBeNegative) And channelList.ContainsKey(currentChannel) Then
             MainForm.lblCurrentWavelength.Text = channelList(currentChannel).Item("wavelength")
             MainForm.lblITUChannel.Text = channelList(currentChannel).Item("ituChannel")
             MainForm.lblFrequency.Text = channelList(currentChannel).Item("frequency")
@@ -370,7 +369,7 @@ Public Class TuningLogic
 
         ' A VB lambda cannot use a ByRef parameter, so codingBox is copied into a local for the
         ' ModuleRemoved exit check.
-        Dim exitCheckBox As intCodingBoxDll = codingBox
+        Dim exitCheckBox As SQXBox = codingBox
         Dim endTime = DateTime.Now
         Dim timeToWait As Integer = 20000
         ' Pads the routine out to 20 seconds by subtracting the elapsed whole seconds times 1000,
@@ -395,7 +394,7 @@ Public Class TuningLogic
             currentFrequency = currentFrequency + "."
         End If
 
-        Return currentFrequency.ToString.PadRight(6, "0")
+        Return currentFrequency.PadRight(6, "0")
     End Function
 
     ''' <summary>

@@ -6,12 +6,7 @@
 ' and the module's starting bytes come from the module image file named by the environment
 ' variable SQXBOX_IMAGE (format in the README); with no image no module is inserted and module
 ' reads give FF, as an empty bus does.
-Public Interface intCodingBoxDll
-End Interface
-
 Public Class SQXBox
-    Implements intCodingBoxDll
-
     Private Const ControlPort As Integer = &H38
     Private ReadOnly memory As New Dictionary(Of Integer, Byte)
     Private moduleType As String = "NONE"
