@@ -407,16 +407,16 @@ Public Class TuningLogic
         ' Returns the decimal number converted from the binary number
         BinToDec = 0
 
-        Dim Longueur As Integer, R As Double
-        Dim i As Integer, Compt As Integer
+        Dim position As Integer
+        Dim i As Integer, digit As Integer
 
-        Longueur = Len(Bin)
+        position = Len(Bin)
 
-        For i = 1 To Longueur
-            Compt = Val(Mid(Bin, Longueur, 1))
-            Longueur = Longueur - 1
+        For i = 1 To position
+            digit = Val(Mid(Bin, position, 1))
+            position = position - 1
 
-            If Compt <> "0" Then
+            If digit <> "0" Then
                 BinToDec = BinToDec + 2 ^ (i - 1)
             End If
         Next
@@ -599,7 +599,7 @@ Public Class TuningLogic
     ''' powerOn started from. UpdateQSFPCRC1Checksum passes True, so power goes off first and then
     ''' back on.
     ''' </summary>
-    Public Sub powerCycle(ByRef codingBox As SQXBox, ByRef powerOn As Boolean, delay As Integer)
+    Public Sub PowerCycle(ByRef codingBox As SQXBox, ByRef powerOn As Boolean, delay As Integer)
         codingBox.waitFor(delay, Nothing)
         TogglePower(codingBox, powerOn)
         codingBox.waitFor(delay, Nothing)
@@ -614,20 +614,20 @@ Public Class TuningLogic
     ''' a six-second wait and a power cycle. It returns True whenever it finishes.
     ''' </summary>
     Public Function UpdateQSFPCRC1Checksum(ByRef codingBox As SQXBox) As Boolean
-        codingBox.wrI2C(80, Convert.ToInt32("7B", 16), CommonLogic.HexStringToByteArray("556E6C6B"))
+        codingBox.wrI2C(80, &H7B, CommonLogic.HexStringToByteArray("556E6C6B"))
         codingBox.waitFor(200, Nothing)
-        codingBox.wrI2C(80, Convert.ToInt32("7F", 16), CommonLogic.HexStringToByteArray("00"))
+        codingBox.wrI2C(80, &H7F, CommonLogic.HexStringToByteArray("00"))
         codingBox.waitFor(200, Nothing)
         Dim QSFP1Page0 As String = codingBox.rdI2C(80, 128, 128, 1, 1)
         codingBox.waitFor(200, Nothing)
 
         Dim checksum = CommonLogic.GetChecksum(QSFP1Page0, "0", "3F")
-        codingBox.wrI2C(80, Convert.ToInt32("BF", 16), CommonLogic.HexStringToByteArray(checksum))
+        codingBox.wrI2C(80, &HBF, CommonLogic.HexStringToByteArray(checksum))
         codingBox.waitFor(200, Nothing)
-        codingBox.wrI2C(80, Convert.ToInt32("7B", 16), CommonLogic.HexStringToByteArray("53617665"))
+        codingBox.wrI2C(80, &H7B, CommonLogic.HexStringToByteArray("53617665"))
         codingBox.waitFor(6000, Nothing)
 
-        powerCycle(codingBox, True, 1000)
+        PowerCycle(codingBox, True, 1000)
         Return True
     End Function
 
@@ -648,7 +648,7 @@ Public Class TuningLogic
         ' a List(Of Double) in offsets order. XFP and QSFP first select the given page through
         ' register 127 on address 80.
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(80, Convert.ToInt32("7F", 16), {page})
+            codingBox.wrI2C(80, &H7F, {page})
         End If
         Dim calculations As New List(Of Double)
         For Each offset As Integer In offsets
@@ -666,9 +666,7 @@ Public Class TuningLogic
 
 
                     temperatureString = temperatureString.Replace("0", "2").Replace("1", "0").Replace("2", "1")
-                    Dim toAdd = (BinToDec(temperatureString) + 1)
-                    toAdd = toAdd / -1
-                    toDivide = toAdd
+                    toDivide = -(BinToDec(temperatureString) + 1)
 
                 Case "0"c
 
@@ -736,7 +734,7 @@ Public Class TuningLogic
     ''' </summary>
     Public Function CalculateVoltage(ByRef codingBox As SQXBox, ByVal location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(80, Convert.ToInt32("7F", 16), {page})
+            codingBox.wrI2C(80, &H7F, {page})
         End If
         Dim calculations As New List(Of Double)
         For Each offset As Integer In offsets
@@ -777,10 +775,10 @@ Public Class TuningLogic
     ''' </summary>
     Public Function CalculateCurrent(ByRef codingBox As SQXBox, ByVal location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(80, Convert.ToInt32("7F", 16), {page})
+            codingBox.wrI2C(80, &H7F, {page})
         End If
         If page = 17 Then
-            codingBox.wrI2C(80, Convert.ToInt32("7E", 16), New Byte(0) {})
+            codingBox.wrI2C(80, &H7E, New Byte(0) {})
         End If
         Dim calculations As New List(Of Double)
         For Each offset As Integer In offsets
@@ -924,7 +922,7 @@ Public Class TuningLogic
     ''' </summary>
     Public Function CalculateTXValue(ByRef codingBox As SQXBox, ByVal location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(80, Convert.ToInt32("7F", 16), {page})
+            codingBox.wrI2C(80, &H7F, {page})
         End If
         Dim constant As Double = 1
 
@@ -1003,7 +1001,7 @@ Public Class TuningLogic
     ''' </summary>
     Public Function CalculateRXValue(ByRef codingBox As SQXBox, ByVal location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(80, Convert.ToInt32("7F", 16), {page})
+            codingBox.wrI2C(80, &H7F, {page})
         End If
         Dim constant As Double = 0
         Dim slope As Double = 1

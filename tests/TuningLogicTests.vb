@@ -60,7 +60,7 @@ Public Class TuningLogicTests
         form.tuning.TogglePower(box, powerOn)
         Assert.Equal("24", box.rdI2C(&H38, 0, 1, 1, 1))
         Assert.False(powerOn)
-        form.tuning.powerCycle(box, powerOn, 0)
+        form.tuning.PowerCycle(box, powerOn, 0)
         Assert.Equal("24", box.rdI2C(&H38, 0, 1, 1, 1))
         form.tuning.TurnPowerOff(box, True)
         Assert.Equal("24", box.rdI2C(&H38, 0, 1, 1, 1))
