@@ -1011,7 +1011,7 @@ Public Class TuningLogic
         Dim toReturn As New List(Of Double)
         For Each offset As Integer In offsets
             Dim measuredPowerBits As Double = Convert.ToInt32(codingBox.rdI2C(location, offset, 2, 1, 1), 16)
-            Dim adc = (square * Math.Pow(measuredPowerBits, 4)) + (third * Math.Pow(measuredPowerBits, 3)) + (Fourth * Math.Pow(measuredPowerBits, 2)) + (slope * Math.Pow(measuredPowerBits, 1)) + constant
+            Dim adc = (Fourth * Math.Pow(measuredPowerBits, 4)) + (third * Math.Pow(measuredPowerBits, 3)) + (square * Math.Pow(measuredPowerBits, 2)) + (slope * Math.Pow(measuredPowerBits, 1)) + constant
 
             Dim uW = adc * 0.1
             Dim milliwatts = uW / 1000
@@ -1046,13 +1046,13 @@ Public Class TuningLogic
         codingBox.wrI2C(80, 127, {18}) 'address, location to set for loading, bank, page'
         codingBox.waitFor(200, Nothing)
         Dim currentControlRegisters = Convert.ToByte(codingBox.rdI2C(80, 128, 1, 1, 1), 16) And &HF 'mask will turn off unused bits'
-        Dim currentControlRegisters256 = &H50 '100Ghz spacing'
-        Dim Hundred = &H40
+        Dim hundredGhz = &H50 '100Ghz spacing'
+        Dim fiftyGhz = &H40
         Dim newCurrentValue = 0
         If fifty Then
-            newCurrentValue = Hundred
+            newCurrentValue = fiftyGhz
         Else
-            newCurrentValue = currentControlRegisters256
+            newCurrentValue = hundredGhz
         End If
 
         Dim gridSpacing = currentControlRegisters Or newCurrentValue
